@@ -48,7 +48,7 @@ Public Class Form1
         Try
             ' Directory of the running executable. The new files are expected under its nk
             ' subfolder.
-            rPath = Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase) & "\"
+            rPath = Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location) & "\"
             pBar.Minimum = 0
             pBar.Value = 0
             pBar.Visible = True
@@ -104,10 +104,10 @@ Public Class Form1
             ' The shortcut comes from the freshly copied Init directory, so this must run after
             ' the copy into Init.
             If vncRunning Then
-                File.Copy("\NorFlash\nk\Init\VNC Start.lnk", "\NorFlash\Startup\VNC Start.lnk", True)
+                File.Copy("\NorFlash\nk\Init\VNC Start.lnk", "\NorFlash\StartUp\VNC Start.lnk", True)
             End If
 
-            File.Copy("\NorFlash\nk\init\MCTRun.lnk", "\NorFlash\StartUp\MCTRun.lnk", True)
+            File.Copy("\NorFlash\nk\Init\MCTRun.lnk", "\NorFlash\StartUp\MCTRun.lnk", True)
             If File.Exists("\NorFlash\vncActive.txt") Then
                 File.Delete("\NorFlash\vncActive.txt")
             End If
@@ -120,8 +120,8 @@ Public Class Form1
                 File.Copy(rPath & "nk\Def\loopRR.cfg", "\NorFlash\nk\Def\loopRR.cfg", True)
             End If
 
-            File.Copy("\NorFlash\nk\init\_.exe", "\NorFlash\Desktop\_.exe", True)
-            File.Copy("\NorFlash\nk\init\HideTaskbar.exe", "\NorFlash\StartUp\HideTaskbar.exe", True)
+            File.Copy("\NorFlash\nk\Init\_.exe", "\NorFlash\Desktop\_.exe", True)
+            File.Copy("\NorFlash\nk\Init\HideTaskbar.exe", "\NorFlash\StartUp\HideTaskbar.exe", True)
 
             ' Flushing commits the taskbar values written earlier, so they survive the repower the
             ' operator is told to do.
@@ -167,7 +167,7 @@ Public Class Form1
 
             dirArr = Directory.GetFiles("\NorFlash\StartUp\")
             For Each dirElement In dirArr
-                If (dirElement = "\NorFlash\StartUp\desktop.ini") Then
+                If (Path.GetFileName(dirElement) = "desktop.ini") Then
                 Else
                     File.Delete(dirElement)
                 End If

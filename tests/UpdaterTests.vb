@@ -26,7 +26,7 @@ Public Class UpdaterTests
 
             Assert.StartsWith("Update Complete!", Assert.Single(PressStart(form)))
 
-            Assert.Equal(Directory.GetFiles(Package(), "*", SearchOption.AllDirectories).Length + 1, form.pBar.Maximum)
+            Assert.Equal(Names(Package()).Length + 1, form.pBar.Maximum)
         End Using
         For Each tree As String() In {({"MCT", "nk/MCT"}), ({"Help", "nk/Help"}), ({"Resource", "nk/Resource"}), ({"VNC", "VNC"}), ({"Init", "nk/Init"})}
             Assert.Equal(Names(Path.Combine(Package(), tree(0))), Names(Flash & tree(1)))

@@ -34,7 +34,7 @@ Public Class Form1
     Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             Dim Revision As String = System.Reflection.Assembly.GetExecutingAssembly().GetName.Version.ToString()
-            infoLab.Text = "Press ""Start"" to update the MCT7-MC system software for versions V1.0 to " & Revision.Substring(0, Len(Revision) - 2)
+            infoLab.Text = "Press ""Start"" to update the MCT7-MC system software for versions V1.0 to " & Revision.Substring(0, Revision.LastIndexOf("."))
         Catch ex As Exception
 
         End Try
@@ -71,6 +71,10 @@ Public Class Form1
                 Exit Sub
             End If
             If writeTaskbarReg() = False Then
+                ' StartUp is already cleared, so the operator must be able to retry.
+                btnSet.Enabled = True
+                pBar.Visible = False
+                waitLab.Visible = False
                 Exit Sub
             End If
 

@@ -84,6 +84,29 @@ Public Class UpdaterTests
     End Sub
 
     <Fact>
+    Public Sub UpdateThatCannotWriteTheTaskbarStopsAndLetsTheOperatorRetry()
+        Unit.Reset()
+        ' Mono keeps each key as a folder; a file in its place can't be opened as a key.
+        Dim autoHide As String = "/etc/mono/registry/LocalMachine/software/microsoft/shell/autohide"
+        Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree(TaskbarKey & "AutoHide", False)
+        File.WriteAllText(autoHide, "not a key")
+        Try
+            Using form As New Form1
+                form.Show()
+
+                Assert.StartsWith("Error during taskbar reg setup.", Assert.Single(PressStart(form)))
+
+                Assert.True(form.btnSet.Enabled)
+                Assert.False(form.pBar.Visible)
+                Assert.False(form.waitLab.Visible)
+            End Using
+        Finally
+            File.Delete(autoHide)
+        End Try
+        Assert.False(Directory.Exists(Flash & "nk/MCT"))
+    End Sub
+
+    <Fact>
     Public Sub CopyDirectoryWithoutOverwriteKeepsExistingFilesAndNeedsTheSourceAndTheDestinationsParent()
         Dim work As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Directory.CreateDirectory(work & "/source")

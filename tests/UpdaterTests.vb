@@ -69,14 +69,7 @@ Public Class UpdaterTests
         File.WriteAllText(Flash & "StartUp/other.lnk", "old")
         Directory.Move(Path.Combine(Package(), "Help"), Path.Combine(Package(), "Help.away"))
         Try
-            Using form As New Form1
-                form.Show()
-
-                Assert.StartsWith("Error during setup.", Assert.Single(PressStart(form)))
-
-                Assert.True(form.btnSet.Enabled)
-                Assert.False(form.pBar.Visible)
-            End Using
+            PressStartAndSeeItFailWithRetryOpen("Error during setup.")
         Finally
             Directory.Move(Path.Combine(Package(), "Help.away"), Path.Combine(Package(), "Help"))
         End Try
@@ -91,19 +84,23 @@ Public Class UpdaterTests
         Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree(TaskbarKey & "AutoHide", False)
         File.WriteAllText(autoHide, "not a key")
         Try
-            Using form As New Form1
-                form.Show()
-
-                Assert.StartsWith("Error during taskbar reg setup.", Assert.Single(PressStart(form)))
-
-                Assert.True(form.btnSet.Enabled)
-                Assert.False(form.pBar.Visible)
-                Assert.False(form.waitLab.Visible)
-            End Using
+            PressStartAndSeeItFailWithRetryOpen("Error during taskbar reg setup.")
         Finally
             File.Delete(autoHide)
         End Try
         Assert.False(Directory.Exists(Flash & "nk/MCT"))
+    End Sub
+
+    Private Sub PressStartAndSeeItFailWithRetryOpen(ByVal message As String)
+        Using form As New Form1
+            form.Show()
+
+            Assert.StartsWith(message, Assert.Single(PressStart(form)))
+
+            Assert.True(form.btnSet.Enabled)
+            Assert.False(form.pBar.Visible)
+            Assert.False(form.waitLab.Visible)
+        End Using
     End Sub
 
     <Fact>

@@ -67,7 +67,7 @@ Public Class Form1
                 ' removeVNC has already saved the VNC state in vncActive.txt and cleared StartUp.
                 ' After the repower, the next run finds no VNC shortcut, continues, and restores
                 ' it from the marker file.
-                MsgBox("VNC is active and must be auto-disabled! Please repower unit and run setup again to continue.", 48, "VNC Enabled")
+                MsgBox("VNC is active and must be auto-disabled! Please repower unit and run setup again to continue.", MsgBoxStyle.Exclamation, "VNC Enabled")
                 Exit Sub
             End If
             If writeTaskbarReg() = False Then
@@ -134,7 +134,7 @@ Public Class Form1
 
             waitLab.Visible = False
             pBar.Visible = False
-            MsgBox("Update Complete! Please Re-power unit to startup MCT runtime.", 64, "Repower MCT")
+            MsgBox("Update Complete! Please Re-power unit to startup MCT runtime.", MsgBoxStyle.Information, "Repower MCT")
         Catch ex As Exception
             ' Re-enabled so the operator can retry. StartUp is cleared again, and if the VNC
             ' shortcut was already restored, the marker is rewritten so the next run restores it.
@@ -142,7 +142,7 @@ Public Class Form1
             pBar.Visible = False
             waitLab.Visible = False
             removeVNC()
-            MsgBox("Error during setup. A program could be running in memory. Please re-power unit and try again.", 16, "Setup")
+            MsgBox("Error during setup. A program could be running in memory. Please re-power unit and try again.", MsgBoxStyle.Critical, "Setup")
         End Try
 
 
@@ -267,7 +267,7 @@ Public Class Form1
             ' GetDirectories lists only subdirectories, so files in the root are added here.
             f_numFiles += Directory.GetFiles(sourcePath).Length
         Catch ex As Exception
-            MsgBox("Error during getFileNumInDirectories. Please contact factory.", 16, "Setup")
+            MsgBox("Error during getFileNumInDirectories. Please contact factory.", MsgBoxStyle.Critical, "Setup")
         End Try
     End Sub
     ''' <summary>
@@ -299,7 +299,7 @@ Public Class Form1
                 GetDirectories(DirectoryElement, DirectoryList)
             Next
         Catch ex As Exception
-            MsgBox("Error during GetDirectories. Please contact factory.", 16, "Setup")
+            MsgBox("Error during GetDirectories. Please contact factory.", MsgBoxStyle.Critical, "Setup")
         End Try
 
         ' Now, as you have to call this recursively, you don't need any more
@@ -326,7 +326,7 @@ Public Class Form1
             Return True
         Catch ex As Exception
             writeTaskbarReg = False
-            MsgBox("Error during taskbar reg setup. Please contact factory!", 16, "Setup Error")
+            MsgBox("Error during taskbar reg setup. Please contact factory!", MsgBoxStyle.Critical, "Setup Error")
             Return writeTaskbarReg
         End Try
     End Function

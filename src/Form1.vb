@@ -318,16 +318,15 @@ Public Class Form1
         'Set Taskbar Registry entries
         Try
             regKey = Registry.LocalMachine.CreateSubKey("SOFTWARE\Microsoft\Shell\AutoHide")
-            regKey.SetValue("Default", Convert.ToInt32("0"))
+            regKey.SetValue("Default", 0)
             regKey.Close()
             regKey = Registry.LocalMachine.CreateSubKey("SOFTWARE\Microsoft\Shell\OnTop")
-            regKey.SetValue("Default", Convert.ToInt32("0"))
+            regKey.SetValue("Default", 0)
             regKey.Close()
             Return True
         Catch ex As Exception
-            writeTaskbarReg = False
             MsgBox("Error during taskbar reg setup. Please contact factory!", MsgBoxStyle.Critical, "Setup Error")
-            Return writeTaskbarReg
+            Return False
         End Try
     End Function
 

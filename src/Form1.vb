@@ -155,17 +155,17 @@ Public Class Form1
     Private Function removeVNC() As Boolean
         Dim dirArr() As String
         Dim dirElement As String
-        Dim vncAciveFile As StreamWriter = Nothing
+        Dim vncActiveFile As StreamWriter = Nothing
 
         removeVNC = False
         Try
             If File.Exists("\NorFlash\StartUp\VNC Start.lnk") Then
                 ' Written before the StartUp files are deleted, so the VNC state is not lost with
                 ' the shortcut.
-                vncAciveFile = New StreamWriter("\NorFlash\vncActive.txt")
-                vncAciveFile.WriteLine("True")
-                vncAciveFile.Close()
-                vncAciveFile = Nothing
+                vncActiveFile = New StreamWriter("\NorFlash\vncActive.txt")
+                vncActiveFile.WriteLine("True")
+                vncActiveFile.Close()
+                vncActiveFile = Nothing
                 removeVNC = True
             End If
 
